@@ -1,0 +1,38 @@
+Option Explicit On
+
+Public Class frmORCASetting2_2
+    Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
+        ' Cancel writes nothing to the basORCA fields.
+        Me.Close()
+    End Sub
+
+    Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSave.Click
+        Dim intRtn As Integer
+
+        ' Saving needs a digit count; the address, user and password fields may be left empty.
+        If txtKeta.TextLength = 0 Then
+            MessageBox.Show("桁数を指定して下さい。", "指定エラー", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Exit Sub
+        End If
+
+        ' All basORCA fields are set before Put_Sys_ORCA2 runs, since that call takes no
+        ' arguments.
+        basORCA.strORCAIPAddress = txtIPAdd.Text
+        basORCA.strORCAIPAddress2 = txtIPAdd2.Text
+        basORCA.intORCAKanjyaKeta = Convert.ToInt32(txtKeta.Text)
+        basORCA.strORCA_DBID = txtUser.Text
+        basORCA.strORCA_DBPass = txtPass.Text
+        intRtn = basORCA.Put_Sys_ORCA2()
+
+
+        Me.Close()
+    End Sub
+
+    Private Sub frmORCASetting2_2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        txtKeta.Text = basORCA.intORCAKanjyaKeta.ToString
+        txtIPAdd.Text = basORCA.strORCAIPAddress
+        txtIPAdd2.Text = basORCA.strORCAIPAddress2
+        txtUser.Text = basORCA.strORCA_DBID
+        txtPass.Text = basORCA.strORCA_DBPass
+    End Sub
+End Class
