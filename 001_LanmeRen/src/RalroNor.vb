@@ -19,9 +19,8 @@ Public Class RalroNor
         End Get
         Set(ByVal Value As System.Drawing.Color)
             m_OnBackColor = Value
-            ' Applied at once whatever the focus state; the next Enter or Leave event repaints
-            ' with the matching colour.
-            Me.BackColor = m_OnBackColor
+            ' Applied at once only while the box has focus; otherwise the next Enter applies it.
+            If Me.ContainsFocus Then Me.BackColor = m_OnBackColor
         End Set
     End Property
 

@@ -1,6 +1,7 @@
 Module basAccessDB
 
     Public strWorkAccessDBName As String    ' 作業用Accessの名前
+    Public strWorkAccessDBProvider As String = "System.Data.OleDb"   ' 作業用データのプロバイダ
 
     '
     ' 作業用データファイル名をIniから読む（WinApp用）
@@ -26,6 +27,12 @@ Module basAccessDB
                     Read_Buffer.Capacity(), strIniFileName)
 
         strWorkAccessDBName = Read_Buffer.ToString()
+
+        ' 作業用データのプロバイダをIniから読む
+        intPos = GetPrivateProfileString("Option", "WorkDataProvider", "System.Data.OleDb", Read_Buffer, _
+                    Read_Buffer.Capacity(), strIniFileName)
+
+        strWorkAccessDBProvider = Read_Buffer.ToString()
 
         Return (0)
 

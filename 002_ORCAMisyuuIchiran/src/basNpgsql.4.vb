@@ -297,8 +297,8 @@ Partial Module basNpgsql
                     i = i + 1
                     If IsDBNull(NpgsqlDataRdr("kbncd")) = False Then strORCAByotoCode(i) = NpgsqlDataRdr("kbncd").ToString.Trim
                     If IsDBNull(NpgsqlDataRdr("kanritbl")) = False Then
-                        strORCAByotoName(i) = WAKO_MidB(NpgsqlDataRdr("kanritbl").ToString.Trim, 3, 20).Trim
-                        strORCAByotoNyuinCode(i) = WAKO_MidB(NpgsqlDataRdr("kanritbl").ToString.Trim, 57, 9)
+                        strORCAByotoName(i) = GARROLIO_MidB(NpgsqlDataRdr("kanritbl").ToString.Trim, 3, 20).Trim
+                        strORCAByotoNyuinCode(i) = GARROLIO_MidB(NpgsqlDataRdr("kanritbl").ToString.Trim, 57, 9)
                     End If
                 Loop
                 NpgsqlDataRdr.Close()
@@ -441,7 +441,7 @@ Partial Module basNpgsql
                         lenWD = strWD.Length()
                         strORCADoctorCode(i) = strWD.Substring(1, lenWD - 1)
                     End If
-                    If IsDBNull(NpgsqlDataRdr("kanritbl")) = False Then strORCADoctorName(i) = WAKO_MidB(NpgsqlDataRdr("kanritbl").ToString, 97, 40).Trim
+                    If IsDBNull(NpgsqlDataRdr("kanritbl")) = False Then strORCADoctorName(i) = GARROLIO_MidB(NpgsqlDataRdr("kanritbl").ToString, 97, 40).Trim
                 Loop
                 NpgsqlDataRdr.Close()
             End If
@@ -482,7 +482,7 @@ Partial Module basNpgsql
                 Do While (NpgsqlDataRdr.Read())
                     i = i + 1
                     If IsDBNull(NpgsqlDataRdr("kbncd")) = False Then strORCADoctorCode(i) = NpgsqlDataRdr("kbncd").ToString.Trim
-                    If IsDBNull(NpgsqlDataRdr("kanritbl")) = False Then strORCADoctorName(i) = WAKO_MidB(NpgsqlDataRdr("kanritbl").ToString, 97, 40).Trim
+                    If IsDBNull(NpgsqlDataRdr("kanritbl")) = False Then strORCADoctorName(i) = GARROLIO_MidB(NpgsqlDataRdr("kanritbl").ToString, 97, 40).Trim
                 Loop
                 NpgsqlDataRdr.Close()
             End If

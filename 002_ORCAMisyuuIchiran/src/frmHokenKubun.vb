@@ -98,7 +98,7 @@ Public Class frmHokenKubun
 
                                 'データを保存
                                 Syoki2 = " Values " & "(" & pHokenKbn & "," & pMeiSyou & "," & pSyukeiKbn & ")"
-                                rtn = Execute_Query_Compact2(Syoki & Syoki2, 0)
+                                rtn = Execute_Query_OleDB(Syoki & Syoki2, 0)
                                 ' Only a return of -1 is treated as a failed insert.
                                 If rtn = -1 Then
                                     MessageBox.Show("データが保存できません。", "エラー発生", _
