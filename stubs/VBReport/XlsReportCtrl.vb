@@ -5,13 +5,10 @@
 Namespace VBReport.XlsReportCtrl
 
     Public Enum xlPageCenter
-        None = 0
         Horizontal = 1
-        Vertical = 2
     End Enum
 
     Public Enum xlViewZoom
-        Normal = 0
         FitPage = 1
     End Enum
 
