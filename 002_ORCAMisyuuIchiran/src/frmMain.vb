@@ -162,7 +162,9 @@ Public Class frmMain
     End Sub
 
     Private Sub mnuHokenKubun_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHokenKubun.Click
-        frmHokenKubun.ShowDialog()
+        Using frm As New frmHokenKubun
+            frm.ShowDialog()
+        End Using
         Set_Calc_Kubun()
     End Sub
 

@@ -95,4 +95,41 @@ Public Class SettingFormTests
                      Work_Rows("SELECT 保険区分, 名称, 集計区分 FROM 集計区分 ORDER BY 保険区分"))
     End Sub
 
+    <Fact>
+    Public Sub HokenKubun_menu_opens_only_the_stored_rows_after_a_cancel()
+        New_WorkFile()
+        DB_Open_OLEDB()
+        Execute_Query_OleDB("INSERT INTO 集計区分 VALUES ('00', '国保', '1'), ('39', '後期', '2')", 0)
+        DB_Close_OLEDB()
+
+        Dim lstShown As New List(Of String)
+        Using frm As New frmMain
+            frm.Show()
+            ' 1回目は行を足してキャンセル、2回目は表示された行を控えて閉じる
+            Cancel_HokenKubun(frm, Sub(frmKubun) frmKubun.dgvData.Rows.Add("03", Nothing, "9"))
+            Cancel_HokenKubun(frm, Sub(frmKubun) lstShown.AddRange(frmKubun.dgvData.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join("|", r.Cells(0).Value, r.Cells(1).Value, r.Cells(2).Value))))
+            frm.Close()
+        End Using
+        Assert.Equal({"00|国保|1", "39|後期|2", "||"}, lstShown)
+    End Sub
+
+    ' メニューから保険区分マスタを開き、開いた画面に action を行ってからキャンセルで閉じる
+    Private Sub Cancel_HokenKubun(ByVal frm As frmMain, ByVal action As Action(Of frmHokenKubun))
+        Using tmrClose As New Timer
+            tmrClose.Interval = 200
+            AddHandler tmrClose.Tick, Sub()
+                                          Dim frmKubun As frmHokenKubun = Application.OpenForms.OfType(Of frmHokenKubun).FirstOrDefault(Function(f) f.Visible)
+                                          If frmKubun Is Nothing Then Exit Sub
+                                          tmrClose.Stop()
+                                          Try
+                                              action(frmKubun)
+                                          Finally
+                                              frmKubun.cmdCancel.PerformClick()
+                                          End Try
+                                      End Sub
+            tmrClose.Start()
+            frm.mnuHokenKubun.PerformClick()
+        End Using
+    End Sub
+
 End Class
