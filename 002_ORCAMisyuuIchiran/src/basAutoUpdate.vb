@@ -30,7 +30,7 @@ Module basAutoUpdate
 
         Catch ex As Exception
             intAns = 1
-
+            MessageBox.Show(ex.Message, "エラー発生", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
         Return (intAns)
@@ -65,9 +65,11 @@ Module basAutoUpdate
             '<未収一覧表>Ver-x.y.z.a は2014/10/1以降 利用可能です。</未収一覧表>
             '
             intPoint = strHTML.IndexOf("Ver-", 0)
-            If (intPoint <> 0) Then
+            If (intPoint >= 0) Then
                 intWk2 = strHTML.IndexOf(" は", intPoint)
                 strVer1 = strHTML.Substring(intPoint, intWk2 - intPoint) ' Ver1
+            Else
+                Throw New Exception("更新ページにバージョンがありません。")
             End If
 
             ' バージョンに相違がある場合も処理（一つ手前のバージョンにも対応のため）
@@ -80,6 +82,9 @@ Module basAutoUpdate
 
         Catch ex As Exception
             Check_Update = False
+            ' 確認できなかったことは呼び出し元へ（最新版とは言わない）
+            If objWC IsNot Nothing Then objWC.Dispose()
+            Throw
         End Try
 
     End Function

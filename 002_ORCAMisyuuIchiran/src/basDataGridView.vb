@@ -72,6 +72,7 @@ Public Module basDataGridView
             If sr Is Nothing = False Then sr.Close()
         Catch ex As Exception
             intRtn = -1
+            If sr Is Nothing = False Then sr.Close()
         End Try
         Return intRtn
     End Function

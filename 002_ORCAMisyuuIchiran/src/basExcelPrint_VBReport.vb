@@ -42,7 +42,8 @@ Module basExcelPrint_VBReport
 
             intRowcnt = objDGV.Rows.Count
             ' Each copied line must split into at least this many fields, or ss(i - 1) throws.
-            intLine = objDGV.ColumnCount
+            ' Hidden columns are not copied, so only the visible ones count.
+            intLine = objDGV.Columns.Cast(Of DataGridViewColumn).Count(Function(col) col.Visible)
 
             ' Header text is always included, so the first line of the copied text is the title
             ' row that s_head reads.
@@ -66,7 +67,8 @@ Module basExcelPrint_VBReport
                 .Start.File()
                 .Page.Begin(strWSName, "1") '１ページ目開始
                 ' intPageLineCnt counts every line, the title included. With intWLineCount 40, a
-                ' page spans sheet rows 0 to 39, and the 41st line starts page two.
+                ' page spans sheet rows 0 to 39, and the 41st line starts page two under its own
+                ' title row.
                 For Each s As String In l
                     Dim ss As String() = s.Split(c, StringSplitOptions.None)
                     intPageLineCnt = intPageLineCnt + 1
@@ -74,7 +76,10 @@ Module basExcelPrint_VBReport
                     If (intPageLineCnt > intWLineCount) Then
                         .Page.End()                       '頁締め完了
                         .Page.Begin(strWSName, "1")       '次ページ開始
-                        intPageLineCnt = 1
+                        For i As Integer = 1 To intLine
+                            .Pos(i - 1, 0).Value = s_head(i - 1)
+                        Next
+                        intPageLineCnt = 2
                     End If
                     '毎頁責めの先頭行の場合（タイトル行）
                     If (intPageLineCnt = 1) Then
@@ -145,7 +150,7 @@ Module basExcelPrint_VBReport
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
             intRowcnt = objDGV.Rows.Count
-            intLine = objDGV.ColumnCount
+            intLine = objDGV.Columns.Cast(Of DataGridViewColumn).Count(Function(col) col.Visible)
 
             objDGV.ClipboardCopyMode = System.Windows.Forms.DataGridViewClipboardCopyMode.EnableAlwaysIncludeHeaderText
             objDGV.RowHeadersVisible = False   '印刷結果にRow-index 1列、邪魔なので一旦消す
@@ -297,7 +302,7 @@ Module basExcelPrint_VBReport
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
             intRowcnt = objDGV.Rows.Count
-            intLine = objDGV.ColumnCount
+            intLine = objDGV.Columns.Cast(Of DataGridViewColumn).Count(Function(col) col.Visible)
 
             objDGV.ClipboardCopyMode = System.Windows.Forms.DataGridViewClipboardCopyMode.EnableAlwaysIncludeHeaderText
             objDGV.RowHeadersVisible = False   '印刷結果にRow-index 1列、邪魔なので一旦消す
@@ -429,7 +434,7 @@ Module basExcelPrint_VBReport
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
             intRowcnt = objDGV.Rows.Count
-            intLine = objDGV.ColumnCount
+            intLine = objDGV.Columns.Cast(Of DataGridViewColumn).Count(Function(col) col.Visible)
 
             objDGV.ClipboardCopyMode = System.Windows.Forms.DataGridViewClipboardCopyMode.EnableAlwaysIncludeHeaderText
             objDGV.RowHeadersVisible = False   '印刷結果にRow-index 1列、邪魔なので一旦消す
@@ -610,7 +615,8 @@ Module basExcelPrint_VBReport
                         If (intPageLineCnt > intWLineCount) Then
                             .Page.End()                       '頁締め完了
                             .Page.Begin(strWSName, "1")       '次ページ開始
-                            intPageLineCnt = 1
+                            ' 先頭行（タイトル行の位置）は空けて、この行はその下へ
+                            intPageLineCnt = 2
                         End If
                     End If
 

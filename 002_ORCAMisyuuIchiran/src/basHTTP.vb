@@ -33,9 +33,8 @@ Module basHTTP
         Dim strRetMsg As String = ""
         Try
             ' Waits up to 600000 ms (10 minutes) to connect, shows a progress dialog and
-            ' overwrites strWFile. With DoNothing, a user cancel raises no exception, so an empty
-            ' result does not prove the file arrived.
-            My.Computer.Network.DownloadFile(strWURL, strWFile, "username", "password", True, 600000, True, FileIO.UICancelOption.DoNothing)
+            ' overwrites strWFile. A user cancel throws, so it comes back as an error message.
+            My.Computer.Network.DownloadFile(strWURL, strWFile, "username", "password", True, 600000, True, FileIO.UICancelOption.ThrowException)
         Catch ex As Exception
             'ダウンロード失敗時
             strRetMsg = ex.Message

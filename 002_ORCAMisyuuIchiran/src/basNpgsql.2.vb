@@ -332,10 +332,11 @@ Partial Module basNpgsql
             strKanjyaCode = Create_OrcaKanjyaCode(strWPTCode)
             strSql = "SELECT tbl_ptinf.* from tbl_ptinf INNER JOIN tbl_ptnum on tbl_ptinf.ptid=tbl_ptnum.ptid" & _
                         " WHERE tbl_ptnum.ptnum='" & Replace(strKanjyaCode, "'", "''") & "'"
-            ' "NG" is set only after the code conversion. An exception before this point returns
-            ' an empty string.
+            ' "NG" is set only after the code conversion. An exception returns an empty string.
             strResult = "NG"
             intResult = Execute_QueryNpgSQL(strSql, 1)
+            ' A failed query is no answer: "" as for an exception, not "NG".
+            If intResult = -1 Then strResult = ""
             If Not NpgsqlDataRdr Is Nothing Then
                 If NpgsqlDataRdr.HasRows Then
 
@@ -347,7 +348,7 @@ Partial Module basNpgsql
                 End If
             End If
         Catch ex As Exception
-
+            strResult = ""
         End Try
 
         Return strResult
@@ -364,9 +365,11 @@ Partial Module basNpgsql
             strSql = "SELECT tbl_ptinf.* from tbl_ptinf INNER JOIN tbl_ptnum on tbl_ptinf.ptid=tbl_ptnum.ptid" & _
                         " WHERE tbl_ptnum.ptnum='" & Replace(strKanjyaCode, "'", "''") & "'"
 
-            ' An exception before this point returns an empty string rather than "NO".
+            ' An exception returns an empty string rather than "NO".
             strResult = "NO"
             intResult = Execute_QueryNpgSQL(strSql, 1)
+            ' A failed query is no answer: "" as for an exception, not "NO".
+            If intResult = -1 Then strResult = ""
             If Not NpgsqlDataRdr Is Nothing Then
                 If NpgsqlDataRdr.HasRows Then
 
@@ -387,7 +390,7 @@ Partial Module basNpgsql
                 End If
             End If
         Catch ex As Exception
-
+            strResult = ""
         End Try
 
         Return strResult
@@ -505,6 +508,7 @@ Partial Module basNpgsql
                         End If
                         Exit While
                     End While
+                    NpgsqlDataRdr.Close()
                 End If
             End If
         Catch ex As Exception

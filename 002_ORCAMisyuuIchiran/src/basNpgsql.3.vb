@@ -9,8 +9,8 @@ Partial Module basNpgsql
         intRet = 0
         ORCA_GetRireki_DoctorCode = ""
         Try
-            strSQL = "SELECT drcd FROM tbl_jyurrk where hospnum=" + strWHospNum & " AND ptid=" + strWPTID & " AND sryka='" + strWKa & "' AND sryymd='" + strWYmd & "' AND nyugaikbn='" + strWNyugai & "'"
-            intRet = Execute_QueryNpgSQL(strSQL, 1)
+            strSQL = "SELECT drcd FROM tbl_jyurrk where hospnum=@p0 AND ptid=@p1 AND sryka=@p2 AND sryymd=@p3 AND nyugaikbn=@p4"
+            intRet = Execute_QueryNpgSQL(strSQL, 1, strWHospNum, strWPTID, strWKa, strWYmd, strWNyugai)
             If Not (NpgsqlDataRdr Is Nothing) AndAlso NpgsqlDataRdr.HasRows Then
                 Do While NpgsqlDataRdr.Read()
                     If Not IsDBNull(NpgsqlDataRdr.Item("drcd")) Then
@@ -31,8 +31,8 @@ Partial Module basNpgsql
         ORCA_GetRireki_DoctorCode2 = ""
         Try
             intRet = basNpgsql.Open_ORCA_DB2
-            strSQL = "SELECT drcd FROM tbl_jyurrk where hospnum=" + strWHospNum & " AND ptid=" + strWPTID & " AND sryka='" + strWKa & "' AND sryymd='" + strWYmd & "' AND nyugaikbn='" + strWNyugai & "'"
-            intRet = basNpgsql.Execute_QueryNpgSQL2(strSQL, 1)
+            strSQL = "SELECT drcd FROM tbl_jyurrk where hospnum=@p0 AND ptid=@p1 AND sryka=@p2 AND sryymd=@p3 AND nyugaikbn=@p4"
+            intRet = basNpgsql.Execute_QueryNpgSQL2(strSQL, 1, strWHospNum, strWPTID, strWKa, strWYmd, strWNyugai)
             If Not (NpgsqlDataRdr2 Is Nothing) AndAlso NpgsqlDataRdr2.HasRows Then
                 Do While NpgsqlDataRdr2.Read()
                     If Not IsDBNull(NpgsqlDataRdr2.Item("drcd")) Then
@@ -61,8 +61,8 @@ Partial Module basNpgsql
         Try
             strSQL = "SELECT tbl_ptnum.ptnum, tbl_srykarrk.*, tbl_syskanri.kanritbl" _
                    & " FROM (tbl_srykarrk INNER JOIN tbl_ptnum ON tbl_srykarrk.ptid = tbl_ptnum.ptid) INNER JOIN tbl_syskanri ON tbl_srykarrk.sryka = tbl_syskanri.kbncd" _
-                   & " WHERE tbl_ptnum.ptnum='" + strWPTNUM + "' AND tbl_syskanri.kanricd='1005'"
-            ORCA_GetRireki_Ka = Execute_QueryNpgSQL(strSQL, 1)
+                   & " WHERE tbl_ptnum.ptnum=@p0 AND tbl_syskanri.kanricd='1005'"
+            ORCA_GetRireki_Ka = Execute_QueryNpgSQL(strSQL, 1, strWPTNUM)
             intWRecCount = 0
             If Not (NpgsqlDataRdr Is Nothing) AndAlso NpgsqlDataRdr.HasRows Then
                 Do While NpgsqlDataRdr.Read()
@@ -89,6 +89,7 @@ Partial Module basNpgsql
             End If
         Catch ex As Exception
             intRirekiKaCount = 0
+            ORCA_GetRireki_Ka = -1
         End Try
     End Function
 
@@ -100,8 +101,8 @@ Partial Module basNpgsql
         strWPatientLastDay = ""
         strWPatientLastKa = ""
         Try
-            strSQL = "SELECT tbl_srykarrk.* FROM tbl_srykarrk WHERE tbl_srykarrk.ptid=" + strWPTID & " ORDER BY lastymd DESC"
-            ORCA_GetRireki_Ka2 = Execute_QueryNpgSQL(strSQL, 1)
+            strSQL = "SELECT tbl_srykarrk.* FROM tbl_srykarrk WHERE tbl_srykarrk.ptid=@p0 ORDER BY lastymd DESC"
+            ORCA_GetRireki_Ka2 = Execute_QueryNpgSQL(strSQL, 1, strWPTID)
             If Not (NpgsqlDataRdr Is Nothing) AndAlso NpgsqlDataRdr.HasRows Then
                 Dim intCount As Integer = 0
                 Dim intFirstFl As Integer = 1
@@ -133,8 +134,8 @@ Partial Module basNpgsql
         Dim strSQL As String
         ORCA_GetSyoshin_Ka = ""
         Try
-            strSQL = "SELECT tbl_srykarrk.* FROM tbl_srykarrk WHERE ptid=" + strWPtId + " AND sryka='" + strWka + "'"
-            intRet = Execute_QueryNpgSQL(strSQL, 1)
+            strSQL = "SELECT tbl_srykarrk.* FROM tbl_srykarrk WHERE ptid=@p0 AND sryka=@p1"
+            intRet = Execute_QueryNpgSQL(strSQL, 1, strWPtId, strWka)
             If Not (NpgsqlDataRdr Is Nothing) AndAlso NpgsqlDataRdr.HasRows Then
                 Do While NpgsqlDataRdr.Read()
                     Debug.Print("AA=" + NpgsqlDataRdr.Item("syosinymd1").ToString().Trim)
@@ -165,13 +166,13 @@ Partial Module basNpgsql
                 strWYoyakuKakunin(intWKariNum2) = ""
                 strWYoyakuKubun(intWKariNum2) = ""
             Next
-            strSQL = "select  tbl_yyk.*,tbl_yykcom.comment from tbl_yyk INNER JOIN tbl_yykcom ON tbl_yyk.yykymd=tbl_yykcom.yykymd AND tbl_yyk.yykid=tbl_yykcom.yykid Where ptid=" + strwPTid & " AND tbl_yyk.yykid<>0"
+            strSQL = "select  tbl_yyk.*,tbl_yykcom.comment from tbl_yyk INNER JOIN tbl_yykcom ON tbl_yyk.yykymd=tbl_yykcom.yykymd AND tbl_yyk.yykid=tbl_yykcom.yykid Where ptid=@p0 AND tbl_yyk.yykid<>0"
             If strWYDay.Length <> 0 Then
                 strSQL = strSQL & " AND tbl_yyk.yykymd='" & CovertData_YYYYMMDD(strWYDay, "yyyyMMdd") & "'"
             End If
 
             intWKariNum2 = 0
-            intRet = Execute_QueryNpgSQL(strSQL, 1)
+            intRet = Execute_QueryNpgSQL(strSQL, 1, strwPTid)
             If Not (NpgsqlDataRdr Is Nothing) AndAlso NpgsqlDataRdr.HasRows Then
                 Do While NpgsqlDataRdr.Read()
                     intWKariNum2 = (intWKariNum2 + 1)
@@ -233,16 +234,16 @@ Partial Module basNpgsql
                    & " FROM tbl_yyk" _
                    & " LEFT JOIN tbl_yykcom ON (tbl_yyk.yykid = tbl_yykcom.yykid)" _
                    & " AND (tbl_yyk.yykymd = tbl_yykcom.yykymd)" _
-                   & " Where ptid=" + strwPTid & " AND tbl_yyk.yykid<>0 and tbl_yyk.sryka='" + strWKa + "'"
+                   & " Where ptid=@p0 AND tbl_yyk.yykid<>0 and tbl_yyk.sryka=@p2"
             If strWYDay.Length <> 0 Then
                 strWYDay = strWYDay.Replace("/", "")
-                strSQL = strSQL & " AND tbl_yyk.yykymd='" & strWYDay & "'"
+                strSQL = strSQL & " AND tbl_yyk.yykymd=@p1"
             Else
                 strSQL = strSQL & " AND tbl_yyk.yykymd='" & Date.Today.ToString("yyyyMMdd") & "'"
             End If
 
             intWKariNum2 = 0
-            intRet = Execute_QueryNpgSQL(strSQL, 1)
+            intRet = Execute_QueryNpgSQL(strSQL, 1, strwPTid, strWYDay, strWKa)
             If Not (NpgsqlDataRdr Is Nothing) AndAlso NpgsqlDataRdr.HasRows Then
                 Do While NpgsqlDataRdr.Read()
                     intWKariNum2 = (intWKariNum2 + 1)
@@ -302,12 +303,12 @@ Partial Module basNpgsql
             strWUketukeHoken(intWKariNum2) = ""
         Next
         Try
-            strSQL = "SELECT * FROM tbl_uketuke Where ptid=" + strwPTid & " AND ukeid<>0"
+            strSQL = "SELECT * FROM tbl_uketuke Where ptid=@p0 AND ukeid<>0"
             If strWDay.Length <> 0 Then
-                strSQL = strSQL & " AND ukeymd='" & strWDay & "'"
+                strSQL = strSQL & " AND ukeymd=@p1"
             End If
             intWKariNum2 = 0
-            intRet = Execute_QueryNpgSQL(strSQL, 1)
+            intRet = Execute_QueryNpgSQL(strSQL, 1, strwPTid, strWDay)
             If Not (NpgsqlDataRdr Is Nothing) AndAlso NpgsqlDataRdr.HasRows Then
                 Do While NpgsqlDataRdr.Read()
                     intWKariNum2 = (intWKariNum2 + 1)

@@ -523,8 +523,8 @@ Partial Module basNpgsql
         strWWcode = strwCode
         lenWD = 0
         ' Drops a leading "1" so that a full kbncd matches codes loaded by ORCA_Get_Doctor. An
-        ' empty code throws here, and nothing catches it.
-        If strWWcode.Substring(0, 1) = "1" Then
+        ' empty code matches no doctor and gives "".
+        If strWWcode.StartsWith("1") Then
             lenWD = strWWcode.Length()
             strWWcode = strWWcode.Substring(1, lenWD - 1)
         End If

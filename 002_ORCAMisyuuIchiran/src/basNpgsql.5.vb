@@ -588,11 +588,11 @@ Partial Module basNpgsql
                 While NpgsqlDataRdr.Read()                                                  ' 取得できた
 
                     If IsDBNull(NpgsqlDataRdr("kanritbl")) = False Then                     ' データあり
-                        ' The whole kanritbl is trimmed before cutting fixed columns, so it needs
-                        ' at least 95 characters. Shorter data throws in a Substring, the function
-                        ' returns 1, and any fields already cut stay set.
+                        ' The whole kanritbl is trimmed before cutting fixed columns, so a name
+                        ' shorter than its 60 characters is padded back to 95 characters.
                         strHospitalData = NpgsqlDataRdr("kanritbl").ToString.Trim()
                         If strHospitalData.Length > 0 Then
+                            strHospitalData = strHospitalData.PadRight(95)
                             ' The layout is 0-1 prefecture code, 2 fee table, 3-9 institution
                             ' code, 10 kind, 11-34 ID, 35-94 name.
                             strORCAHospitalKenCode = strHospitalData.Substring(0, 2)        ' 医療機関県コード
@@ -638,10 +638,11 @@ Partial Module basNpgsql
                     ' A DBNull column gives "" from ToString, so the length check below skips it.
                     strHospitalData = NpgsqlDataRdr("kanritbl").ToString.Trim                   ' 医療機関情報
                     If strHospitalData.Length > 0 Then
-                        ' The layout is 0-6 zip, 7-106 address, 107-121 tel, 122-136 fax, so at
-                        ' least 137 characters are needed. Shorter data throws and returns 1.
+                        ' The layout is 0-6 zip, 7-106 address, 107-121 tel, 122-136 fax, so the
+                        ' trimmed data is padded back to 137 characters.
                         ' Unlike HospitalData1, these fields keep their padding because they are
                         ' not trimmed.
+                        strHospitalData = strHospitalData.PadRight(137)
                         strORCAHospitalZip = strHospitalData.Substring(0, 7)                   ' 郵便番号
                         strORCAHospitalAddress = strHospitalData.Substring(7, 100)                   ' 住所
                         strORCAHospitalTel = strHospitalData.Substring(107, 15)                   ' 電話

@@ -34,6 +34,9 @@ Partial Module basNpgsql
         strPatientHokenHonka = ""               'HONKA
         strPatientHokenStart = ""               'START
         strPatientHokenEnd = ""               'END
+        strPatientHokenCode = ""
+        strPatientHokenName = ""
+        strPatientID = ""
         intPatientKohiCount = 0
         'Spaceに設定
         For i = 0 To 5
@@ -135,6 +138,9 @@ Partial Module basNpgsql
                     ' The second subsidy goes to slot 2 when a first subsidy exists, and to slot 1
                     ' when it does not, because the count starts at 0 for each call.
                     intPatientKohiCount = intPatientKohiCount + 1
+                    If NpgsqlDataRdr("koh2_tanseidoname").ToString.Trim.Length > 0 Then
+                        strPatientKohiName(intPatientKohiCount) = NpgsqlDataRdr("koh2_tanseidoname").ToString.Trim
+                    End If
                     If NpgsqlDataRdr("ftnjanum2").ToString.Trim.Length > 0 Then
                         strPatientKohiNumberF(intPatientKohiCount) = NpgsqlDataRdr("ftnjanum2").ToString.Trim
                     End If
@@ -298,9 +304,8 @@ Partial Module basNpgsql
                     End If
 
                     If Not IsDBNull(NpgsqlDataRdr("kanritbl")) Then
-                        ' Substring(0, 20) requires kanritbl to be at least 20 characters. A
-                        ' shorter value throws, and the catch makes the whole load return 0.
-                        strORCAKaName(i) = NpgsqlDataRdr("kanritbl").ToString.Substring(0, 20).Trim
+                        ' The name is the first 20 characters of kanritbl; a shorter one is padded.
+                        strORCAKaName(i) = NpgsqlDataRdr("kanritbl").ToString.PadRight(20).Substring(0, 20).Trim
                     End If
                 Loop
                 NpgsqlDataRdr.Close()
@@ -339,9 +344,9 @@ Partial Module basNpgsql
                     i = i + 1
                     If NpgsqlDataRdr("kbncd").ToString.Trim.Length > 0 Then
                         strORCAKaCode(i) = NpgsqlDataRdr("kbncd").ToString.Trim
-                        ' kanritbl is not null-checked here. A null becomes "", its Substring
-                        ' throws, and the function returns 0.
-                        strORCAKaName(i) = NpgsqlDataRdr("kanritbl").ToString.Substring(0, 20).Trim
+                        ' kanritbl is not null-checked here. A null becomes "" and gives an empty
+                        ' name.
+                        strORCAKaName(i) = NpgsqlDataRdr("kanritbl").ToString.PadRight(20).Substring(0, 20).Trim
                     End If
                 Loop
                 NpgsqlDataRdr.Close()
@@ -523,8 +528,8 @@ Partial Module basNpgsql
     End Function
 
     ''' <summary>
-    ''' Loads kanricd '1041' into slots 1 to the returned count. Names go through the same
-    ''' 20-character Substring as the Ka loader, so a shorter name ends the load with 0.
+    ''' Loads kanricd '1041' into slots 1 to the returned count. Names are the first 20 characters,
+    ''' as in the Ka loader.
     ''' </summary>
     Public Function ORCA_Get_NyukinCD() As Integer
         Dim i As Integer
@@ -552,7 +557,7 @@ Partial Module basNpgsql
                     End If
 
                     If Not IsDBNull(NpgsqlDataRdr("kanritbl")) Then
-                        strORCANyukinName(i) = NpgsqlDataRdr("kanritbl").ToString.Substring(0, 20).Trim
+                        strORCANyukinName(i) = NpgsqlDataRdr("kanritbl").ToString.PadRight(20).Substring(0, 20).Trim
                     End If
                 Loop
                 NpgsqlDataRdr.Close()

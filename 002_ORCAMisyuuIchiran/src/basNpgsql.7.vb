@@ -508,7 +508,7 @@ Partial Module basNpgsql
                     ' filled.
                     If Not IsDBNull(NpgsqlDataRdr("kbncd")) Then strORCAYoyakuDetailCode(intCnt) = NpgsqlDataRdr.Item("kbncd").ToString.Trim
                     ' Only the first 20 characters of kanritbl are kept as the name.
-                    If Not IsDBNull(NpgsqlDataRdr("kanritbl")) Then strORCAYoyakuDetailName(intCnt) = NpgsqlDataRdr.Item("kanritbl").ToString.Substring(0, 20).Trim
+                    If Not IsDBNull(NpgsqlDataRdr("kanritbl")) Then strORCAYoyakuDetailName(intCnt) = NpgsqlDataRdr.Item("kanritbl").ToString.PadRight(20).Substring(0, 20).Trim
                 Loop
                 NpgsqlDataRdr.Close()
             End If
@@ -558,7 +558,7 @@ Partial Module basNpgsql
                     ' 20.
                     intCnt = intCnt + 1
                     If Not IsDBNull(NpgsqlDataRdr("kbncd")) Then strORCAYoyakuNaiyoCode(intCnt) = NpgsqlDataRdr.Item("kbncd").ToString.Trim
-                    If Not IsDBNull(NpgsqlDataRdr("kanritbl")) Then strORCAYoyakuNaiyo(intCnt) = NpgsqlDataRdr.Item("kanritbl").ToString.Substring(0, 20).Trim
+                    If Not IsDBNull(NpgsqlDataRdr("kanritbl")) Then strORCAYoyakuNaiyo(intCnt) = NpgsqlDataRdr.Item("kanritbl").ToString.PadRight(20).Substring(0, 20).Trim
                 Loop
                 NpgsqlDataRdr.Close()
             End If

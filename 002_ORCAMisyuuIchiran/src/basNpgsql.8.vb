@@ -113,9 +113,9 @@ Partial Module basNpgsql
             strWORCA_PTName = ""
             strWORCA_PTSex = ""
             strWORCA_PTBirth = ""
-            Dim strWSQL As String = "SELECT tbl_ptnum.ptnum, tbl_ptinf.* FROM tbl_ptinf INNER JOIN tbl_ptnum ON tbl_ptinf.ptid = tbl_ptnum.ptid WHERE tbl_ptnum.ptnum='" & strWPTCode & "'"
+            Dim strWSQL As String = "SELECT tbl_ptnum.ptnum, tbl_ptinf.* FROM tbl_ptinf INNER JOIN tbl_ptnum ON tbl_ptinf.ptid = tbl_ptnum.ptid WHERE tbl_ptnum.ptnum=@p0"
             Dim ret As Integer
-            ret = Execute_QueryNpgSQL(strWSQL, 1)
+            ret = Execute_QueryNpgSQL(strWSQL, 1, strWPTCode)
 
             If Not NpgsqlDataRdr Is Nothing AndAlso NpgsqlDataRdr.HasRows Then
                 Do While NpgsqlDataRdr.Read = True
@@ -163,15 +163,15 @@ Partial Module basNpgsql
             Dim strWSQL2 As String
             strWSQL = "SELECT tbl_jyurrk.*,to_date(sryymd,'YYYY/MM/DD') as SyohoDay FROM tbl_jyurrk"
 
-            strWSQL2 = " WHERE ptid=" & strWPTID & " AND nyugaikbn='2' AND sryymd<'" & strWDay & "'"
+            strWSQL2 = " WHERE ptid=@p0 AND nyugaikbn='2' AND sryymd<@p1"
             strWSQL2 &= " AND (srykbn2='01' or srykbn3='01' or srykbn4='01')"
 
             If strWka.Length > 0 Then
-                strWSQL2 &= " AND sryka='" & strWka & "'"
+                strWSQL2 &= " AND sryka=@p2"
             End If
             strWSQL2 &= " ORDER BY sryymd DESC LIMIT 3 OFFSET 0"
             Dim ret As Integer
-            ret = Execute_QueryNpgSQL2(strWSQL & strWSQL2, 1)
+            ret = Execute_QueryNpgSQL2(strWSQL & strWSQL2, 1, strWPTID, strWDay, strWka)
 
             If Not NpgsqlDataRdr2 Is Nothing AndAlso NpgsqlDataRdr2.HasRows Then
                 Do While NpgsqlDataRdr2.Read = True
@@ -207,11 +207,11 @@ Partial Module basNpgsql
             Dim strWWSyohoDay As String = ""
             '除外対象項目がある場合は取得
             If Not strWWSkipCode.Length = 0 Then
-                strWSQL = "SELECT zainum from tbl_sryact where ptid=" & strWPTID & " AND nyugaikbn='2' AND sryka='" & strWka & "'"
-                strWSQL &= " AND sryym<='" & strWWKey & "'"
+                strWSQL = "SELECT zainum from tbl_sryact where ptid=@p0 AND nyugaikbn='2' AND sryka=@p1"
+                strWSQL &= " AND sryym<=@p2"
                 strWSQL &= " AND (srycd1='008500036' or srycd2='008500036' or srycd3='008500036' or srycd4='008500036' or srycd5='008500036') "
 
-                intWRet = Execute_QueryNpgSQL(strWSQL, 1)
+                intWRet = Execute_QueryNpgSQL(strWSQL, 1, strWPTID, strWka, strWWKey)
 
                 If Not NpgsqlDataRdr Is Nothing AndAlso NpgsqlDataRdr.HasRows Then
                     Do While NpgsqlDataRdr.Read = True
@@ -238,13 +238,13 @@ Partial Module basNpgsql
             strWSQL &= "WHERE "
             strWSQL &= "(tbl_sryact.srysyukbn<>'290' AND (tbl_sryact.srysyukbn>'147' AND tbl_sryact.srysyukbn<'235') ) "
             strWSQL &= " AND (tbl_sryacct_main.srykbn='21' or tbl_sryacct_main.srykbn='22' or tbl_sryacct_main.srykbn='23' or tbl_sryacct_main.srykbn='14') "
-            strWSQL &= "AND tbl_sryacct_main.ptid=" & strWPTID
-            strWSQL &= " AND tbl_sryacct_main.nyugaikbn='2' AND tbl_sryacct_main.sryka='" & strWka & "'"
-            strWSQL &= " AND tbl_sryacct_main.sryym<='" & strWWKey & "'"
+            strWSQL &= "AND tbl_sryacct_main.ptid=@p0"
+            strWSQL &= " AND tbl_sryacct_main.nyugaikbn='2' AND tbl_sryacct_main.sryka=@p1"
+            strWSQL &= " AND tbl_sryacct_main.sryym<=@p2"
             strWSQL &= strWWZaiNum
             strWSQL &= " GROUP BY tbl_sryacct_main.sryym ORDER BY tbl_sryacct_main.sryym DESC"
 
-            intWRet = Execute_QueryNpgSQL(strWSQL, 1)
+            intWRet = Execute_QueryNpgSQL(strWSQL, 1, strWPTID, strWka, strWWKey)
 
             If Not NpgsqlDataRdr Is Nothing AndAlso NpgsqlDataRdr.HasRows Then
                 Do While NpgsqlDataRdr.Read = True
@@ -291,18 +291,18 @@ Partial Module basNpgsql
             strWSQL = "SELECT tbl_jyurrk.ptid,to_date(sryymd,'yyyyMMdd') as SyohoDay FROM tbl_jyurrk"
             strWSQL &= " INNER JOIN tbl_ptnum ON tbl_jyurrk.ptid=tbl_ptnum.ptid"
 
-            strWSQL2 = " WHERE ptnum='" & strWPTNum & "' AND nyugaikbn='2' AND sryymd<'" & strWDay2 & "'"
+            strWSQL2 = " WHERE ptnum=@p0 AND nyugaikbn='2' AND sryymd<@p1"
             strWSQL2 &= " AND (srykbn2='01' or srykbn3='01' or srykbn4='01')"
 
             If strWka.Length > 0 Then
-                strWSQL2 &= " AND sryka='" & strWka & "'"
+                strWSQL2 &= " AND sryka=@p2"
             End If
             strWSQL2 &= " ORDER BY sryymd DESC LIMIT 3 OFFSET 0"
 
             strNowPatientID = ""
 
             Dim ret As Integer
-            ret = Execute_QueryNpgSQL(strWSQL & strWSQL2, 1)
+            ret = Execute_QueryNpgSQL(strWSQL & strWSQL2, 1, strWPTNum, strWDay2, strWka)
 
             If Not NpgsqlDataRdr Is Nothing AndAlso NpgsqlDataRdr.HasRows Then
                 Do While NpgsqlDataRdr.Read = True
@@ -364,18 +364,18 @@ Partial Module basNpgsql
 
             strWSQL = "INSERT INTO tbl_uketuke(ukeymd,ukeid,uketime,ptid,name,sryka,srynaiyo,opid,creymd,upymd,uphms,hospnum"
 
-            strWSQL2 = " Values ('" & strWDay & "'," & strWUNum & ",'" & strWTime & "','" & strWPTID & "','" & strWPTName & "','" & strWKa & "','"
-            strWSQL2 &= strWNaiyo & "','ormaster','" & strWDay & "','" & strWDay & "','" & strWTime & "',1"
+            strWSQL2 = " Values ('" & strWDay & "'," & strWUNum & ",'" & strWTime & "',@p0,@p1,@p2,"
+            strWSQL2 &= "@p3,'ormaster','" & strWDay & "','" & strWDay & "','" & strWTime & "',1"
 
             If strWDrCode.Length > 0 Then
                 strWSQL &= ",drcd)"
-                strWSQL2 &= " ,'" & strWDrCode & "')"
+                strWSQL2 &= " ,@p4)"
             Else
                 strWSQL &= ")"
                 strWSQL2 &= ")"
             End If
 
-            intWRet = Execute_QueryNpgSQL(strWSQL & strWSQL2, 0)
+            intWRet = Execute_QueryNpgSQL(strWSQL & strWSQL2, 0, strWPTID, strWPTName, strWKa, strWNaiyo, strWDrCode)
             If intWRet <> -1 Then
 
                 strWSQL = "UPDATE tbl_uketuke SET ptid=" & strWUNum & " where ukeymd='" & strWDay & "' AND ukeid=0"
@@ -384,10 +384,11 @@ Partial Module basNpgsql
 
             End If
         Catch ex As Exception
-
+            Return -1
         End Try
 
-        Return 0
+        ' 登録か連番の更新が失敗したら-1
+        Return If(intWRet = -1, -1, 0)
 
     End Function
 
@@ -453,8 +454,8 @@ Partial Module basNpgsql
 
         strWDay = strWDay.Replace("/", "")
         strWSQL = "UPDATE tbl_yyk SET kakren='6' " & _
-                     " where ptid=" & strwID & " AND yykymd='" & strWDay & "' AND sryka='" & strWKa & "'"
-        intwErr = Execute_QueryNpgSQL(strWSQL, 0)
+                     " where ptid=@p0 AND yykymd=@p1 AND sryka=@p2"
+        intwErr = Execute_QueryNpgSQL(strWSQL, 0, strwID, strWDay, strWKa)
 
         Return intwErr
 

@@ -326,11 +326,11 @@ Partial Module basNpgsql
     Public Function Close_ORCA_DB_Tran() As Integer
         Dim intRtn As Integer = 0
         Try
-            ' This pairs with Open_ORCA_DB_Tran: the blnOpenORCADB flag guards the close of
+            ' This pairs with Open_ORCA_DB_Tran: the blnOpenORCADB2 flag guards the close of
             ' NpgsqlConn2.
-            If blnOpenORCADB = True Then
+            If blnOpenORCADB2 = True Then
                 NpgsqlConn2.Close()
-                blnOpenORCADB = False
+                blnOpenORCADB2 = False
             End If
         Catch ex As Exception
             intRtn = -1
@@ -375,11 +375,12 @@ Partial Module basNpgsql
 
     '============================================================================================
     Public Function Execute_QueryNpgSQL(ByVal strwSQL As String,
-                                        ByVal intRetFlag As Integer) As Integer
+                                        ByVal intRetFlag As Integer,
+                                        ByVal ParamArray objWValues() As Object) As Integer
         ' The result is 0 on success and -1 on failure. With intRetFlag 0 a positive affected-row
         ' count passes through, while the -1 that ExecuteNonQuery gives for statements without a
         ' row count becomes 0. With any other intRetFlag the rows are left open in NpgsqlDataRdr
-        ' and 0 is returned.
+        ' and 0 is returned. objWValues go into @p0, @p1 ... of strwSQL in order.
         Dim intRet As Integer = -1
         Try
             Cursor.Current = Cursors.WaitCursor
@@ -398,6 +399,7 @@ Partial Module basNpgsql
                 .CommandText = strwSQL
                 .Connection = NpgsqlConn
             End With
+            Set_NpgsqlParameters(NpgsqlCmd, objWValues)
             If intRetFlag = 0 Then
                 intRet = NpgsqlCmd.ExecuteNonQuery()
             Else
@@ -424,7 +426,8 @@ Partial Module basNpgsql
     End Function
 
     Public Function Execute_QueryNpgSQL2(ByVal strwSQL As String,
-                                         ByVal intRetFlag As Integer) As Integer
+                                         ByVal intRetFlag As Integer,
+                                         ByVal ParamArray objWValues() As Object) As Integer
         Dim intRet As Integer = -1
         Try
             '当関数内のデータリーダに対してエラーは発生させない
@@ -438,14 +441,16 @@ Partial Module basNpgsql
                 .CommandTimeout = 600
                 .Connection = NpgsqlConn2
             End With
+            Set_NpgsqlParameters(NpgsqlCmd2, objWValues)
             If intRetFlag = 0 Then
                 intRet = NpgsqlCmd2.ExecuteNonQuery()
             Else
                 NpgsqlDataRdr2 = NpgsqlCmd2.ExecuteReader()
             End If
-            ' Positive affected-row counts come back as 0, so unlike Execute_QueryNpgSQL the
-            ' caller cannot read a row count here.
-            If intRet > 0 Then
+            ' Positive affected-row counts, and the -1 of a read or of a statement without a row
+            ' count, come back as 0, so unlike Execute_QueryNpgSQL the caller cannot read a row
+            ' count here.
+            If intRet > 0 OrElse intRet = -1 Then
                 intRet = 0
 
             End If
@@ -478,9 +483,9 @@ Partial Module basNpgsql
             If intRetFlag = 0 Then
                 intRet = NpgsqlCmd3.ExecuteNonQuery()
             Else
-                NpgsqlDataRdr2 = NpgsqlCmd3.ExecuteReader()
+                NpgsqlDataRdr3 = NpgsqlCmd3.ExecuteReader()
             End If
-            If intRet > 0 Then
+            If intRet > 0 OrElse intRet = -1 Then
                 intRet = 0
 
             End If
@@ -529,6 +534,15 @@ Partial Module basNpgsql
         Return intRet
     End Function
     '============================================================================================
+    ' SQLの @p0, @p1 … に値を順に入れる。型は決めずに送るので、'…' と書いた値と同じく列の型で読まれる
+    ' （Nothing は文字列をつないだときと同じく ""）
+    Private Sub Set_NpgsqlParameters(ByVal objCmd As Npgsql.NpgsqlCommand, ByVal objWValues() As Object)
+        objCmd.Parameters.Clear()
+        For i As Integer = 0 To objWValues.Length - 1
+            objCmd.Parameters.Add(New NpgsqlParameter("p" & i.ToString(), NpgsqlTypes.NpgsqlDbType.Unknown)).Value = If(objWValues(i), "")
+        Next
+    End Sub
+    '============================================================================================
     Public Function Get_UketukeNumberMax() As String
         Dim intRet As Integer
         Dim strWkANO As String = ""
@@ -545,11 +559,12 @@ Partial Module basNpgsql
 
             intRet = Execute_QueryNpgSQL(strWkSQL, 1)
             If NpgsqlDataRdr IsNot Nothing AndAlso NpgsqlDataRdr.HasRows Then
-                ' Each non-null ukeid overwrites strWkANO, so the value returned is the one from
-                ' the last row read. It stays "" when there are no rows or on any error.
+                ' The first non-null ukeid, the highest, is returned. It stays "" when there are no
+                ' rows or on any error.
                 While NpgsqlDataRdr.Read
                     If IsDBNull(NpgsqlDataRdr.Item("ukeid")) = False Then
                         strWkANO = NpgsqlDataRdr.Item("ukeid").ToString
+                        Exit While
                     End If
                 End While
                 NpgsqlDataRdr.Close()
@@ -635,10 +650,9 @@ Partial Module basNpgsql
     Public Function Open_ORCA_DB_Tran() As Integer
         Dim intRtn As Integer = 0
         Try
-            ' This checks and sets blnOpenORCADB, the same flag as Open_ORCA_DB, while opening
-            ' NpgsqlConn2. Once either one is open the other does nothing, so only one of them can
-            ' be active at a time.
-            If blnOpenORCADB = False Then
+            ' This checks and sets blnOpenORCADB2, the flag of NpgsqlConn2 that it opens, as
+            ' Open_ORCA_DB2 does. Once either one is open the other does nothing.
+            If blnOpenORCADB2 = False Then
                 'DB接続文字列　作成
                 strConnectionORCA = Create_Connection_Npgsql2()
                 NpgsqlConn2 = New Npgsql.NpgsqlConnection(strConnectionORCA)
@@ -648,11 +662,11 @@ Partial Module basNpgsql
                 ' NpgsqlConn2 before Close_ORCA_DB_Tran. Closing the connection with the
                 ' transaction still pending abandons it.
                 NpgsqlTran = NpgsqlConn2.BeginTransaction()
-                blnOpenORCADB = True
+                blnOpenORCADB2 = True
             End If
         Catch ex As Exception
             intRtn = -1
-            blnOpenORCADB = False
+            blnOpenORCADB2 = False
         End Try
         Return intRtn
     End Function

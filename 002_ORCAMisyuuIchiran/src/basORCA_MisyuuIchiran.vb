@@ -46,6 +46,7 @@ Module basORCA_MisyuuIchiran
         Dim strPaTKuData As String = ""
         Dim strSql3 As String
         Dim strWHDD As String
+        Dim lstWPatient As New List(Of String)    '作業用患者へ登録済みの患者ID
 
         ' Indexes 1 to 22 map to the insert columns in order. Index 0 is unused.
         ReDim strMisyuuData(22)
@@ -275,6 +276,12 @@ Module basORCA_MisyuuIchiran
 
                         intRet = 8
                         intRetCode = Execute_Query_OleDB(strSql2 & ")" & strSql3 & ")", 0)
+                        If intRetCode <> 0 Then
+                            System.Windows.Forms.Cursor.Current = Cursors.Default
+                            MessageBox.Show("作業用未収金に登録できません。", "エラー", _
+                                     MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                            Return -1
+                        End If
 
                         intRet = 10
                         ' strWHD is reused here as a column list. The period clause was already
@@ -316,7 +323,17 @@ Module basORCA_MisyuuIchiran
                             strPaTKuData = strPaTKuData & ",'" & Esc_SqlStr(strORCAPatientHomeTel2) & "'"
                         End If
 
-                        intRetCode = Execute_Query_OleDB(strWHD & ")" & strPaTKuData & ")", 0)
+                        ' 作業用患者は患者ごとに1行：同じ患者の2枚目からの請求では登録しない
+                        If Not lstWPatient.Contains(strMisyuuData(1)) Then
+                            intRetCode = Execute_Query_OleDB(strWHD & ")" & strPaTKuData & ")", 0)
+                            If intRetCode <> 0 Then
+                                System.Windows.Forms.Cursor.Current = Cursors.Default
+                                MessageBox.Show("作業用患者に登録できません。", "エラー", _
+                                         MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                                Return -1
+                            End If
+                            lstWPatient.Add(strMisyuuData(1))
+                        End If
 
                     End If
 
@@ -349,10 +366,14 @@ Module basORCA_MisyuuIchiran
         Catch ex As Exception
             MessageBox.Show(ex.Message, "エラー Get MisyuuData", _
                            MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        Finally
+            ' Every path, the early returns included, closes the work file.
+            intRetCode = DB_Close_OLEDB()
         End Try
 
         ' Only reached after an exception, because every other path returns earlier.
         System.Windows.Forms.Cursor.Current = Cursors.Default
+        Return -1
 
     End Function    '<--- End of Get_MisyuuData()
 

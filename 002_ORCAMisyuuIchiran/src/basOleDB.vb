@@ -8,6 +8,8 @@ Module basOleDB
 
     Public OledbConn As System.Data.Common.DbConnection
     Public OledbDataRdr As System.Data.Common.DbDataReader
+    ' 開いている間のトランザクション（Commit しないまま閉じると元に戻る）
+    Public OledbTran As System.Data.Common.DbTransaction
 
     '
     ' 作業用データファイルを開く：0、開けなければ-1
@@ -47,6 +49,7 @@ Module basOleDB
 
             objCmd = OledbConn.CreateCommand()
             objCmd.CommandText = strwSQL
+            objCmd.Transaction = OledbTran
             For Each objValue As Object In objWValues
                 objPrm = objCmd.CreateParameter()
                 objPrm.Value = objValue
@@ -74,11 +77,15 @@ Module basOleDB
             If OledbDataRdr IsNot Nothing AndAlso Not OledbDataRdr.IsClosed Then
                 OledbDataRdr.Close()
             End If
+            If OledbTran IsNot Nothing Then
+                OledbTran.Dispose()
+            End If
             If OledbConn IsNot Nothing Then
                 OledbConn.Close()
             End If
         Catch ex As Exception
         End Try
+        OledbTran = Nothing
         OledbDataRdr = Nothing
         OledbConn = Nothing
         Return 0

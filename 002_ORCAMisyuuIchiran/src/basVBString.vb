@@ -31,8 +31,8 @@ Module basVBString
         Dim st_sjis As Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
         Dim b() As Byte = st_sjis.GetBytes(stTarget)
 
-        ' iByteSize must not exceed the encoded byte length, or GetString throws.
-        Return st_sjis.GetString(b, 0, iByteSize)
+        ' As in VB LeftB, a shorter string comes back whole.
+        Return st_sjis.GetString(b, 0, Math.Min(iByteSize, b.Length))
     End Function
 
     Public Function GARROLIO_LenB(ByVal stTarget As String) As Integer
@@ -48,8 +48,9 @@ Module basVBString
         Dim st_sjis As Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
         Dim b() As Byte = st_sjis.GetBytes(stTarget)
 
-        ' iStart is 1-based, as in VB MidB.
-        Return st_sjis.GetString(b, iStart - 1, iByteSize)
+        ' iStart is 1-based, as in VB MidB, which gives only the bytes that are there.
+        Dim intWStart As Integer = Math.Min(iStart - 1, b.Length)
+        Return st_sjis.GetString(b, intWStart, Math.Min(iByteSize, b.Length - intWStart))
     End Function
 
     Public Function GARROLIO_RightB(ByVal stTarget As String, ByVal iByteSize As Integer) As String
@@ -57,6 +58,8 @@ Module basVBString
         Dim st_sjis As Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
         Dim b() As Byte = st_sjis.GetBytes(stTarget)
 
+        ' As in VB RightB, a shorter string comes back whole.
+        iByteSize = Math.Min(iByteSize, b.Length)
         Return st_sjis.GetString(b, b.Length - iByteSize, iByteSize)
     End Function
 

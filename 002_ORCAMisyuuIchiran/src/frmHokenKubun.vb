@@ -7,8 +7,8 @@ Public Class frmHokenKubun
     End Sub
 
     ''' <summary>
-    ''' The form closes even when saving fails. Saving needs more than one grid row, so this screen
-    ''' never leaves the stored table empty.
+    ''' The form stays open when saving fails, with the stored table as it was. Saving needs more
+    ''' than one grid row, so this screen never leaves the stored table empty.
     ''' </summary>
     Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSave.Click
         '保存
@@ -26,6 +26,7 @@ Public Class frmHokenKubun
             'データを保存
             rtn = Put_Data()
         End If
+        If rtn <> 0 Then Exit Sub
 
         '終了
         Me.Close()
@@ -58,7 +59,8 @@ Public Class frmHokenKubun
             Try
                 rtn = DB_Open_OLEDB()
                 ' The whole table is cleared first, so the grid's rows become the complete new
-                ' contents.
+                ' contents. Both are one transaction: a failure leaves the table as it was.
+                OledbTran = OledbConn.BeginTransaction()
                 Syoki = "DELETE FROM 集計区分"
                 rtn = Execute_Query_OleDB(Syoki, 0)
                 If rtn = 0 Then
@@ -103,6 +105,7 @@ Public Class frmHokenKubun
                                 If rtn = -1 Then
                                     MessageBox.Show("データが保存できません。", "エラー発生", _
                                                     MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                                    Put_Data = -1
                                     Exit Function
                                 End If
                             End If
@@ -111,14 +114,19 @@ Public Class frmHokenKubun
                 Else
                     MessageBox.Show("現在の集計区分マスタが削除できません。", "エラー発生", _
                                     MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    Put_Data = -1
                     Exit Function
                 End If
+                OledbTran.Commit()
             Catch ex As Exception
                 MessageBox.Show(ex.Message, "エラー発生", _
                                 MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Put_Data = -1
                 Exit Function
+            Finally
+                ' Closing also rolls back what was not committed.
+                rtn = DB_Close_OLEDB()
             End Try
-            rtn = DB_Close_OLEDB()
         End If
 
     End Function
@@ -164,6 +172,8 @@ Public Class frmHokenKubun
             End If
             rtn = DB_Close_OLEDB()
         Catch ex As Exception
+            rtn = DB_Close_OLEDB()
+            dgvData.Visible = True
             MessageBox.Show(ex.Message, "エラー発生", _
                             MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

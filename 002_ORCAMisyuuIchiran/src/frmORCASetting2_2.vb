@@ -8,9 +8,11 @@ Public Class frmORCASetting2_2
 
     Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSave.Click
         Dim intRtn As Integer
+        Dim intKeta As Integer
 
-        ' Saving needs a digit count; the address, user and password fields may be left empty.
-        If txtKeta.TextLength = 0 Then
+        ' Saving needs a digit count, a whole number; the address, user and password fields may be
+        ' left empty.
+        If txtKeta.TextLength = 0 OrElse Not Integer.TryParse(txtKeta.Text, intKeta) Then
             MessageBox.Show("桁数を指定して下さい。", "指定エラー", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
         End If
@@ -19,7 +21,7 @@ Public Class frmORCASetting2_2
         ' arguments.
         basORCA.strORCAIPAddress = txtIPAdd.Text
         basORCA.strORCAIPAddress2 = txtIPAdd2.Text
-        basORCA.intORCAKanjyaKeta = Convert.ToInt32(txtKeta.Text)
+        basORCA.intORCAKanjyaKeta = intKeta
         basORCA.strORCA_DBID = txtUser.Text
         basORCA.strORCA_DBPass = txtPass.Text
         intRtn = basORCA.Put_Sys_ORCA2()

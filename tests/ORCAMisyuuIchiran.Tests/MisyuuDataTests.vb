@@ -75,9 +75,15 @@ Public Class MisyuuDataTests
     Public Sub Syukei_error_returns_close_their_messages()
         ' データなし
         Dim lstCaptions As List(Of String) = Answer_MessageBox(Sub() Assert.Equal(-1, Syukei("全て", 0, "2041/01/22", "2041/01")))
+        ' 自費金額が NULL の請求（例外）、患者の登録がない請求（作業用患者に入らない）は成功としない
+        ORCA_Bill(9001, "2", 90014, "20510110", 1000, 0, 0, "20510110", "1", 0)
+        ORCA_Execute("UPDATE tbl_syunou_main SET jihi_total=NULL WHERE ptid=9001 AND denpnum=90014")
+        lstCaptions.AddRange(Answer_MessageBox(Sub() Assert.Equal(-1, Syukei("全て", 0, "2051/01/22", "2051/01"))))
+        ORCA_Bill(9005, "2", 90051, "20610110", 1000, 0, 0, "20610110", "1", 0)
+        lstCaptions.AddRange(Answer_MessageBox(Sub() Assert.Equal(-1, Syukei("全て", 0, "2061/01/22", "2061/01"))))
         strWorkAccessDBName = IO.Path.Combine(IO.Path.GetTempPath(), "no_such_work_file.db")
         lstCaptions.AddRange(Answer_MessageBox(Sub() Assert.Equal(-1, Syukei("全て", 0, "2031/01/22"))))
-        Assert.Equal({"データなし", "エラー"}, lstCaptions)
+        Assert.Equal({"データなし", "エラー Get MisyuuData", "エラー", "エラー"}, lstCaptions)
     End Sub
 
     <Fact>

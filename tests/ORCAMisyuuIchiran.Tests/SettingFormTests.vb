@@ -46,7 +46,11 @@ Public Class SettingFormTests
             Assert.Equal({"7", "localhost", "127.0.0.1"}, {frm.txtKeta.Text, frm.txtIPAdd.Text, frm.txtIPAdd2.Text})
             frm.txtKeta.Text = ""
             Assert.Equal({"指定エラー"}, Answer_MessageBox(Sub() frm.cmdSave.PerformClick()))
+            frm.txtKeta.Text = "五"
+            Assert.Equal({"指定エラー"}, Answer_MessageBox(Sub() frm.cmdSave.PerformClick()))
         End Using
+        Get_Sys_ORCA2()
+        Assert.Equal(7, intORCAKanjyaKeta)
         Use_ORCA()
         Put_Sys_ORCA2()
     End Sub
@@ -91,6 +95,16 @@ Public Class SettingFormTests
         End Using
 
         ' 空の名称は NULL、数字でない集計区分は文字列
+        Assert.Equal({"00|NULL|1", "39|後期|A", "XX|公費|5"},
+                     Work_Rows("SELECT 保険区分, 名称, 集計区分 FROM 集計区分 ORDER BY 保険区分"))
+
+        ' 登録できない行（"1,0" は数値として値2つになる）があれば表は元のまま、画面も閉じない
+        Using frm As New frmHokenKubun
+            frm.Show()
+            frm.dgvData.Rows(0).Cells(2).Value = "1,0"
+            Assert.Equal({"エラー発生"}, Answer_MessageBox(Sub() frm.cmdSave.PerformClick()))
+            Assert.True(frm.Visible)
+        End Using
         Assert.Equal({"00|NULL|1", "39|後期|A", "XX|公費|5"},
                      Work_Rows("SELECT 保険区分, 名称, 集計区分 FROM 集計区分 ORDER BY 保険区分"))
     End Sub
