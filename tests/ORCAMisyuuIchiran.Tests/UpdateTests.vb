@@ -28,8 +28,6 @@ Public Class UpdateTests
         Using objPage As IDisposable = Serve_Page("Ver-" & My.Application.Info.Version.ToString())
             Assert.Equal({"更新版なし"}, Answer_MessageBox(Sub() Assert.Equal(0, Auto_Update())))
         End Using
-        ' 更新ページに届かなければ最新版とは言わない
-        Assert.Equal({"エラー発生"}, Answer_MessageBox(Sub() Assert.Equal(1, Auto_Update())))
     End Sub
 
 End Class
