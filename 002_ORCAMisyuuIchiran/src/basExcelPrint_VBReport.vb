@@ -27,20 +27,14 @@ Module basExcelPrint_VBReport
         ' Sends the whole grid, title row included, to sheet strWSName of template strWFile,
         ' starting at the top-left cell, then opens the preview.
         Dim intRet As Integer = 0  'サブルーチン戻り値 0:正常終了 -1:エラー
-        Dim intRowcnt As Integer = 0   'データRowカウンタ
         Dim intLine As Integer = 0     'データ行カウンタ
         Dim intPageLineCnt As Integer = 0 '1ページの行数
         Dim strCRLF As String = System.Environment.NewLine
         Dim c As String() = {","}  'カンマ区切り用文字列配列
-        Dim strWork1 As String = ""
-        Dim strWork2 As String = ""
-        Dim strWork3 As String = ""
-        Dim strWork4 As String = ""
 
         Try
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-            intRowcnt = objDGV.Rows.Count
             ' Each copied line must split into at least this many fields, or ss(i - 1) throws.
             ' Hidden columns are not copied, so only the visible ones count.
             intLine = objDGV.Columns.Cast(Of DataGridViewColumn).Count(Function(col) col.Visible)
@@ -132,9 +126,7 @@ Module basExcelPrint_VBReport
         ' Like DGV2EXCEL, but data starts at row intWLineStart below per-page header cells, with a
         ' page-number cell and an optional totals row. It can also print instead of preview.
         Dim intRet As Integer = 0  'サブルーチン戻り値 0:正常終了 -1:エラー
-        Dim intRowcnt As Integer = 0   'データRowカウンタ
         Dim i As Integer              'カウンタ
-        Dim j As Integer              'カウンタ
         Dim intLine As Integer = 0     'データ行カウンタ
         Dim intPageLineCnt As Integer = 0 '1ページの行数
         Dim intPageCount As Integer = 0 '頁数
@@ -149,7 +141,6 @@ Module basExcelPrint_VBReport
         Try
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-            intRowcnt = objDGV.Rows.Count
             intLine = objDGV.Columns.Cast(Of DataGridViewColumn).Count(Function(col) col.Visible)
 
             objDGV.ClipboardCopyMode = System.Windows.Forms.DataGridViewClipboardCopyMode.EnableAlwaysIncludeHeaderText
@@ -284,9 +275,7 @@ Module basExcelPrint_VBReport
         ' Same layout and paging as DGV2EXCEL2, but every cell is written as it was copied, with
         ' no number conversion.
         Dim intRet As Integer = 0  'サブルーチン戻り値 0:正常終了 -1:エラー
-        Dim intRowcnt As Integer = 0   'データRowカウンタ
         Dim i As Integer              'カウンタ
-        Dim j As Integer              'カウンタ
         Dim intLine As Integer = 0     'データ行カウンタ
         Dim intPageLineCnt As Integer = 0 '1ページの行数
         Dim intPageCount As Integer = 0 '頁数
@@ -301,7 +290,6 @@ Module basExcelPrint_VBReport
         Try
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-            intRowcnt = objDGV.Rows.Count
             intLine = objDGV.Columns.Cast(Of DataGridViewColumn).Count(Function(col) col.Visible)
 
             objDGV.ClipboardCopyMode = System.Windows.Forms.DataGridViewClipboardCopyMode.EnableAlwaysIncludeHeaderText
@@ -416,7 +404,6 @@ Module basExcelPrint_VBReport
         ' Same layout and paging as DGV2EXCEL2, but only the columns listed in strWNumericCell are
         ' converted, and they are kept as numbers.
         Dim intRet As Integer = 0  'サブルーチン戻り値 0:正常終了 -1:エラー
-        Dim intRowcnt As Integer = 0   'データRowカウンタ
         Dim i As Integer              'カウンタ
         Dim j As Integer              'カウンタ
         Dim intLine As Integer = 0     'データ行カウンタ
@@ -433,7 +420,6 @@ Module basExcelPrint_VBReport
         Try
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-            intRowcnt = objDGV.Rows.Count
             intLine = objDGV.Columns.Cast(Of DataGridViewColumn).Count(Function(col) col.Visible)
 
             objDGV.ClipboardCopyMode = System.Windows.Forms.DataGridViewClipboardCopyMode.EnableAlwaysIncludeHeaderText
@@ -572,8 +558,6 @@ Module basExcelPrint_VBReport
         ' Writes up to five chosen grid columns into sheet columns 0 to 4 and saves the result to
         ' strWSave instead of showing it.
         Dim intRet As Integer = 0  'サブルーチン戻り値 0:正常終了 -1:エラー
-        Dim intRowcnt As Integer = 0   'データRowカウンタ
-        Dim i As Integer               'データ項目カウンタ
         Dim intLine As Integer = 0     'データ行カウンタ
         Dim intPageLineCnt As Integer = 0 '1ページの行数
         Dim strCRLF As String = System.Environment.NewLine
@@ -583,7 +567,6 @@ Module basExcelPrint_VBReport
         Try
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-            intRowcnt = objDGV.Rows.Count
             intLine = objDGV.ColumnCount
 
             objDGV.ClipboardCopyMode = System.Windows.Forms.DataGridViewClipboardCopyMode.EnableAlwaysIncludeHeaderText
