@@ -12,14 +12,7 @@ Public Class frmHokenKubun
     ''' </summary>
     Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSave.Click
         '保存
-        Dim rtn, j, NumData As Integer
-        Dim pHokenKbn, pMeiSyou, pSyukeiKbn, NewStartDate, NewEndDate As String
-        Dim Syoki As String = ""
-        Dim Syoki2 As String = ""
-
-        j = 0 : NumData = 0
-        pHokenKbn = "" : pMeiSyou = "" : pSyukeiKbn = ""
-        NewStartDate = "" : NewEndDate = ""
+        Dim rtn As Integer
 
         '画面の内容を保存
         If dgvData.Rows.Count > 1 Then
@@ -45,13 +38,12 @@ Public Class frmHokenKubun
     Private Function Put_Data() As Integer
 
         Dim rtn, j, NumData As Integer
-        Dim pHokenKbn, pMeiSyou, pSyukeiKbn, NewStartDate, NewEndDate As String
+        Dim pHokenKbn, pMeiSyou, pSyukeiKbn As String
         Dim Syoki As String = ""
         Dim Syoki2 As String = ""
 
         j = 0 : NumData = 0
         pHokenKbn = "" : pMeiSyou = "" : pSyukeiKbn = ""
-        NewStartDate = "" : NewEndDate = ""
         Put_Data = 0
         '画面の内容を保存
         If dgvData.Rows.Count > 1 Then
@@ -67,7 +59,7 @@ Public Class frmHokenKubun
                     With dgvData
                         ' The loop also reaches the trailing new-entry row, whose first cell is
                         ' Nothing, so the skip below drops it.
-                        NumData = CInt(.Rows.Count) - 1
+                        NumData = .Rows.Count - 1
                         Syoki = "INSERT INTO 集計区分(保険区分,名称,集計区分)"
                         For j = 0 To NumData
                             '項目１　コード(数値)
@@ -136,7 +128,6 @@ Public Class frmHokenKubun
 
         Dim rtn As Integer = -1
         Dim i As Integer = -1
-        Dim j As Integer = 0
         Set_Data = 0
 
         Try
@@ -149,7 +140,7 @@ Public Class frmHokenKubun
 
             If Not OledbDataRdr Is Nothing AndAlso OledbDataRdr.HasRows = True Then
                 'データ初期化
-                i = -1 : j = 0
+                i = -1
                 With dgvData
                     ' The grid stays hidden while it fills and is shown again after the last row.
                     .Visible = False
@@ -163,7 +154,6 @@ Public Class frmHokenKubun
                         .Rows(i).Cells(0).Value = OledbDataRdr("保険区分").ToString.Trim
                         .Rows(i).Cells(1).Value = OledbDataRdr("名称").ToString.Trim
                         .Rows(i).Cells(2).Value = OledbDataRdr("集計区分").ToString.Trim
-                        j = j + 1
                         Application.DoEvents()
                     Loop
                     'データグリッドビュー１を表示する
