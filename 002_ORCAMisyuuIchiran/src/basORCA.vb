@@ -14,9 +14,7 @@ Module basORCA
 
     '//レセコン特有の時間表示→DateTimePickerなどで利用するTime型(hh:nn)へ変換
     Public Function Convert_Time_Kaikei(ByVal strWTime As String) As String
-        Dim strRetTime
-        Dim strWhh As String = ""
-        Dim strWmm As String = ""
+        Dim strRetTime As String
 
         strRetTime = ""
         ' Billing times have no colon: "0930" gives "09:30", "930" gives "9:30", "0" gives "".
@@ -28,14 +26,12 @@ Module basORCA
                 strRetTime = strWTime.Substring(0, 1) & ":" & strWTime.Substring(1, 2)
             End If
         End If
-        Return CStr(strRetTime)
+        Return strRetTime
     End Function
 
     ''//レセコン用印字時間表示を変換→Time型(hh:nn)へ
     Public Function Convert_Time_Uketuke(ByVal strWTime As String) As String
-        Dim strRetTime
-        Dim strWhh As String = ""
-        Dim strWmm As String = ""
+        Dim strRetTime As String
 
         strRetTime = ""
         If strWTime.Trim.Length > 0 Then
@@ -44,7 +40,7 @@ Module basORCA
             strRetTime = strWTime.Substring(0, 2) & ":" & strWTime.Substring(2, 2) & _
                     ":" & strWTime.Substring(4, 2)
         End If
-        Return CStr(strRetTime)
+        Return strRetTime
     End Function
 
     '//天気区分 ⇒ 表示文字

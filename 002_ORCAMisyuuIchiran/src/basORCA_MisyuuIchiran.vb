@@ -459,7 +459,7 @@ Module basORCA_MisyuuIchiran
         strPath &= Get_AppExeName2() & ".ini"
 
         'プリンタ名
-        ret = WritePrivateProfileString("Option", "PrinterName", strPrinterName.ToString(), strPath)
+        ret = WritePrivateProfileString("Option", "PrinterName", strPrinterName, strPath)
         'ソート順
         ret = WritePrivateProfileString("Option", "IchiranSort", intIchiranSort.ToString(), strPath)
         'ソート順（詳細）
